@@ -1215,7 +1215,9 @@ CloseConnection:
     End Sub
 
     Private Sub radbtn19200_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radbtn19200.CheckedChanged
-        If radbtn19200.Checked = True Then
+        ' InitializeComponent checks this button before the form has a handle; that is not saved,
+        ' so frmMain_Load still finds the saved rate.
+        If radbtn19200.Checked = True And Me.IsHandleCreated Then
             SaveSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "BaudRate", "19200")
         End If
     End Sub
