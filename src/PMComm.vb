@@ -1496,8 +1496,6 @@ Module PMComm
             comm.RtsEnable = False
         End If
 
-        ' A threshold of 1 lets DataReceived fire as soon as one byte arrives.
-        comm.ReceivedBytesThreshold = 1
         ' sBaud is a String here and is converted to an Integer implicitly, so a non-numeric value
         ' fails at this point.
         comm.BaudRate = sBaud
