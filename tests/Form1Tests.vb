@@ -34,13 +34,12 @@ Public Class Form1Tests
                              bytExpected.AddRange(bytCount)
                              bytExpected.AddRange(bytData)
                          End Sub
-        Dim Strings = Function(strLines() As String) strLines.SelectMany(Function(strLine) Text.Encoding.ASCII.GetBytes(strLine & Chr(0))).ToArray()
-        Dim bytHelp() As Byte = Strings(strHelpTopics)
+        Dim bytHelp() As Byte = ZeroEndedBytes(strHelpTopics)
         AddSection("Help Start", BitConverter.GetBytes(CLng(bytHelp.Length)), bytHelp)
         Dim bytIndex() As Byte = {0, &H41, 14, &H41, 28, &H41}
         AddSection("Help Index Start", BitConverter.GetBytes(3), bytIndex)
-        AddSection("Menu Title Start", BitConverter.GetBytes(Strings(strMenuTitles).Length), Strings(strMenuTitles))
-        AddSection("Menu Lines Start", BitConverter.GetBytes(Strings(strMenuLines).Length), Strings(strMenuLines))
+        AddSection("Menu Title Start", BitConverter.GetBytes(ZeroEndedBytes(strMenuTitles).Length), ZeroEndedBytes(strMenuTitles))
+        AddSection("Menu Lines Start", BitConverter.GetBytes(ZeroEndedBytes(strMenuLines).Length), ZeroEndedBytes(strMenuLines))
         AddSection("Font Start", BitConverter.GetBytes(6L), bytFont.Take(6))
         Assert.Equal(bytExpected.ToArray(), File.ReadAllBytes(strPack))
 

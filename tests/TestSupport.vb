@@ -23,6 +23,11 @@ Module TestSupport
         Return strFolder
     End Function
 
+    'The bytes WriteStringToBinFileStream writes for these lines: each line's characters and a zero.
+    Public Function ZeroEndedBytes(ByVal strLines() As String) As Byte()
+        Return strLines.SelectMany(Function(strLine) Text.Encoding.ASCII.GetBytes(strLine & Chr(0))).ToArray()
+    End Function
+
     ''' <summary>
     ''' Builds a language pack with Form1 from sources written here; returns its path.
     ''' </summary>
