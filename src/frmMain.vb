@@ -354,7 +354,8 @@ CloseConnection:
                 intCurrentEEPROMAddress = 16384
 
                 'transfer data from input stream to EEPROM in 256 byte chunks
-                While byteCount > 256
+                ' A rejected page is sent again even when it leaves 256 bytes or fewer.
+                While byteCount > 256 Or j <> k Or i_result <> 1
                     ' A new page is read only when the last reply's checksum k equals the local
                     ' checksum j and the result code is 1; otherwise the same bytes go to the same
                     ' address again. j = k = 0 and i_result = 1 on entry, so the first pass always
@@ -680,7 +681,8 @@ CloseConnection:
 
             ' A zero-length section sends nothing, and intFontStartAddress then equals
             ' intMenuContentStartAddress.
-            While returncount > 0
+            ' A rejected page is sent again even when it was the last one.
+            While returncount > 0 Or checksum <> returnChecksum Or result <> 1
 
                 ' checksum, returnChecksum and result start as 0, 0 and 1, so the first pass reads
                 ' a page; later passes read only when the reply accepted the previous one,
@@ -855,7 +857,8 @@ CloseConnection:
 
             intCurrentEEPROMAddress = intMenuTitleStartAddress - 256
 
-            While returncount > 0
+            ' A rejected page is sent again even when it was the last one.
+            While returncount > 0 Or checksum <> returnChecksum Or result <> 1
 
                 If (checksum = returnChecksum) And (result = 1) Then
 
@@ -1021,7 +1024,8 @@ CloseConnection:
 
             intCurrentEEPROMAddress = intFontStartAddress - 256
 
-            While returncount > 0
+            ' A rejected page is sent again even when it was the last one.
+            While returncount > 0 Or checksum <> returnChecksum Or result <> 1
 
                 If (checksum = returnChecksum) And (result = 1) Then
 

@@ -52,6 +52,7 @@ Public Class Form1Tests
     Public Sub MissingSourceIsReportedAndNothingIsWritten()
         Dim strFolder As String = NewTempFolder()
         Dim frmBuild As Form1 = PM1k__EEPROM_Loader.My.MyProject.Forms.Form1
+        frmBuild.Show()
         For Each txtSource As TextBox In {frmBuild.txtHelpFile, frmBuild.txtMenuTitlesFile, frmBuild.txtMenuLinesFile}
             txtSource.Text = Path.Combine(strFolder, txtSource.Name)
             File.WriteAllText(txtSource.Text, "Line" & vbCrLf)

@@ -34,6 +34,7 @@ Module TestSupport
     Public Function BuildPack(ByVal strHelpTopics() As String, ByVal strMenuTitles() As String, ByVal strMenuLines() As String, ByVal bytFont() As Byte) As String
         Dim strFolder As String = NewTempFolder()
         Dim frmBuild As Form1 = PM1k__EEPROM_Loader.My.MyProject.Forms.Form1
+        frmBuild.Show()
         frmBuild.txtHelpFile.Text = Path.Combine(strFolder, "help.txt")
         frmBuild.txtMenuTitlesFile.Text = Path.Combine(strFolder, "titles.txt")
         frmBuild.txtMenuLinesFile.Text = Path.Combine(strFolder, "lines.txt")
@@ -46,6 +47,7 @@ Module TestSupport
         Using boxes As New MsgBoxCloser
             frmBuild.btnBuild.PerformClick()
         End Using
+        Assert.True(File.Exists(frmBuild.txtOutputFile.Text), "Form1 built no pack")
         Return frmBuild.txtOutputFile.Text
     End Function
 End Module
