@@ -17,8 +17,8 @@ Module PMComm
     ''' Sleep blocks the calling thread and, unlike the wait loop in TxRs232, processes no UI
     ''' messages.
     ''' </summary>
-    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As Long)
-    Public Declare Function GetTickCount Lib "kernel32.dll" () As Long
+    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal dwMilliseconds As UInteger)
+    Public Declare Function GetTickCount Lib "kernel32.dll" () As UInteger
     Private Const comRTS As Integer = 2
     Private Const comNone As Integer = 0
     Private Const comEvReceive As Integer = 2

@@ -454,9 +454,22 @@ CloseConnection:
 
                 'send the help contents to the PM1000+
                 msg = PM_Send_EEPROM_Block(strDevice, bytes, byteCount)
+                If msg = vbNullString Then
+                    strErrorCode = "Error: Echo 7 Sierra"
+                    Return -1
+                End If
+                strData = Split(msg, ",", 2)
+                i_result = strData(0)
+                k = strData(1)
                 lblPageProgress.Text = intPageCount.ToString() & "/" & datablocCount.ToString()
                 ProgressBar1.Value = ProgressBarValue(intPageCount / (datablocCount) * 100)
                 Me.Refresh()
+
+                ' The final page is sent once, with no resend; a rejected page fails the section.
+                If j <> k Or i_result <> 1 Then
+                    MsgBox("Data block transfer has failed on page " & intPageCount.ToString() & ".", vbCritical, "PM1000+ Language Loader Error")
+                    Return -1
+                End If
 
             End Using
 
@@ -1402,6 +1415,7 @@ CloseConnection:
             MsgBox("Exception while indexing input file." & vbCrLf & ex4.ToString(), vbCritical, "PM1000+ Language Loader Error")
             Return -1
         Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
         Return 1

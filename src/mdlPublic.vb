@@ -167,6 +167,8 @@ Module mdlPublic
             MsgBox("Source file not found or does not exist." & vbNewLine & "Source file: " & FilePath, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "PM1000+ Language Loader | File Access Error")
         Catch exc As Exception
             MsgBox("Unknown exception during file read attempt." & vbNewLine & exc.ToString, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "PM1000+ Language Loader | File Access Error")
+        Finally
+            If BinaryFileReader IsNot Nothing Then BinaryFileReader.Close()
         End Try
         ' If the read fails, the words already read are returned and the rest stay zero. The
         ' caller gets no other sign of the failure.
@@ -178,6 +180,8 @@ Module mdlPublic
 
         Dim fleSpecifiedFile As System.IO.FileInfo
         fleSpecifiedFile = New System.IO.FileInfo(MyFilePath)
+        ' A missing file counts as empty, so that the reader's open reports it.
+        If fleSpecifiedFile.Exists = False Then Return 0
 
         Return fleSpecifiedFile.Length
 

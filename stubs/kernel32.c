@@ -1,12 +1,12 @@
 /*
  * Stand-in for the Windows API (kernel32) under Mono: the two functions PMComm declares,
- * Sleep and GetTickCount, built as libkernel32.so. VB's Long is 64-bit, so both take or
- * return a 64-bit integer.
+ * Sleep and GetTickCount, built as libkernel32.so. Both take or return a DWORD,
+ * an unsigned 32-bit integer.
  */
 #include <stdint.h>
 #include <time.h>
 
-void Sleep(int64_t dwMilliseconds)
+void Sleep(uint32_t dwMilliseconds)
 {
     struct timespec ts;
 
@@ -15,11 +15,11 @@ void Sleep(int64_t dwMilliseconds)
     nanosleep(&ts, NULL);
 }
 
-/* Milliseconds from a monotonic clock. */
-int64_t GetTickCount(void)
+/* Milliseconds from a monotonic clock; wraps as the DWORD does. */
+uint32_t GetTickCount(void)
 {
     struct timespec ts;
 
     clock_gettime(CLOCK_MONOTONIC, &ts);
-    return (int64_t)ts.tv_sec * 1000 + ts.tv_nsec / 1000000;
+    return (uint32_t)((uint64_t)ts.tv_sec * 1000 + ts.tv_nsec / 1000000);
 }

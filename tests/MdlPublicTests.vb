@@ -28,5 +28,15 @@ Public Class MdlPublicTests
         Dim strFile As String = Path.Combine(NewTempFolder(), "font.bin")
         File.WriteAllBytes(strFile, {1, 2, 3, 4, 5, 6, 7, 8, 9, 10})
         Assert.Equal(New UInt16() {&H201, &H403, &H605, &H807, &HA09, 0, 0}, ReadFileContentsToUShortArray(strFile))
+        'the file is let go once read
+        File.Open(strFile, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+    End Sub
+
+    <Fact>
+    Public Sub ReadFileContentsToUShortArrayTellsOfAMissingFile()
+        Using boxes As New MsgBoxCloser
+            ReadFileContentsToUShortArray(Path.Combine(NewTempFolder(), "font.bin"))
+            Assert.Equal({"PM1000+ Language Loader | File Access Error"}, boxes.Titles())
+        End Using
     End Sub
 End Class

@@ -81,6 +81,20 @@ Public Class Rs232Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SendFailsAndLeavesTheFlagUnprogrammedWhenTheHelpsLastPageIsRejected()
+        SaveSetting(strSettingsApp, strSettingsSection, "LangFilePath", BuildPack({"Topic"}, {"Title"}, {"Line"}, {1, 2}))
+        'the help's only page, sent after the loop, is the first data block
+        Using meter As New StandinMeter(Nothing, "--bad-checksums", "1")
+            Dim frm As frmMain = NewMainForm()
+            Using boxes As New MsgBoxCloser
+                frm.btnSendEEPROM.PerformClick()
+                Assert.Contains(boxes.strBoxes, Function(strBox) strBox.Contains("Transfer has failed while sending the Help Contents"))
+            End Using
+            Assert.Equal(65535, BitConverter.ToUInt16(meter.EEPROM(), intLargeEepromFittedAddr))
+        End Using
+    End Sub
+
     'The header holds the section's length and start pointer; the data stands at that pointer.
     Private Sub AssertSection(ByVal bytEEPROM() As Byte, ByVal intLengthAddr As Integer, ByVal intPtrAddr As Integer, ByVal intLength As Integer, ByVal bytData() As Byte)
         Assert.Equal(CSng(intLength), BitConverter.ToSingle(bytEEPROM, intLengthAddr))
