@@ -1387,7 +1387,6 @@ Module PMComm
     End Function
     '************************************ Send command to turn remote mode off on device ****************************************
     Public Function PM_RemoteModeOff(ByVal Device As String) As Integer
-        Dim intResp As Integer = 0
         Dim bolResp As Boolean = False
 
         ' The same ":REM:OFF" text is sent whatever Device is. Only the terminator chosen by
@@ -1542,14 +1541,11 @@ ErrHandler:
     '#####################################################################################################################
     Public Function TxRs232(ByVal Device As String, ByVal sCmd As String, Optional ByVal fResponse As Boolean = True, Optional ByVal sText As String = "") As Boolean
         Dim CTS_counter As Integer
-        Dim Responsding As Long
-        Dim TxRespond As Integer
         Dim Tick1 As Long
         Dim CheckCmd As String
         ' A PM1000+ command gets a bare LF terminator, while the PM6000 branch below adds CRLF.
         ' Any device string other than these two sends nothing and returns False.
         If (Device = "PM1000+") Then
-            TxRespond = 1
             TxRs232 = False
             'Check to see if terminator has been sent otherwise send terminator to the meter
             CheckCmd = Right(sCmd, 2)
@@ -1569,13 +1565,11 @@ ErrHandler:
             If comm.IsOpen = False Then
                 Exit Function
             End If
-            Responsding = 0
             CTS_counter = 0
             ' This CTS wait counts loop passes, not time, so how long 250000 passes last depends
             ' on CPU speed. When the limit is reached the command is not written and the function
             ' returns False.
             While Not comm.CtsHolding And CTS_counter < 250000
-                Responsding = Responsding + 1
                 CTS_counter = CTS_counter + 1
             End While
             If (CTS_counter >= 250000) Then
@@ -1603,7 +1597,6 @@ ErrHandler:
             ' arrived within the 10 seconds.
             TxRs232 = True
         ElseIf (Device = "PM6000") Then
-            TxRespond = 1
             TxRs232 = False
             'Check to see if terminator has been sent otherwise send terminator to the meter
             CheckCmd = Right(sCmd, 2)
@@ -1620,11 +1613,9 @@ ErrHandler:
             If comm.IsOpen = False Then
                 Exit Function
             End If
-            Responsding = 0
             CTS_counter = 0
             ' Same pass-counted CTS wait as the PM1000+ branch.
             While Not comm.CtsHolding And CTS_counter < 250000
-                Responsding = Responsding + 1
                 CTS_counter = CTS_counter + 1
             End While
             If (CTS_counter >= 250000) Then
@@ -1656,14 +1647,11 @@ ErrHandler:
         If (Device = "PM1000+") Then
 
             Dim sLen, CTS_counter, count, intBlockSize As Integer
-            Dim Responsding As Long
-            Dim TxRespond As Integer
             Dim Tick1 As Long
 
             ' The payload goes out in 8 byte chunks with a 1 ms pause after each one.
             intBlockSize = 8
 
-            TxRespond = 1
             TxRs232Data = False
             fLfRxd = False
 
@@ -1671,10 +1659,8 @@ ErrHandler:
                 Exit Function
             End If
 
-            Responsding = 0
             CTS_counter = 0
             While Not comm.CtsHolding And CTS_counter < 250000
-                Responsding = Responsding + 1
                 CTS_counter = CTS_counter + 1
             End While
             If (CTS_counter >= 250000) Then

@@ -27,10 +27,7 @@ Public Class frmMain
         Dim strHelp As String
         Dim strMenu As String
         Dim strFontLoad As String
-        Dim strMenu_Contents As String = "Fail"
-        Dim strMenu_Title As String = "Fail"
         Dim strFont As String = "Fail"
-        Dim strSerNumEngMenu As String = "Fail"
 
 
         ' Controls are changed and Me.Refresh called throughout because nothing here yields to the
@@ -289,14 +286,10 @@ CloseConnection:
         Dim i As Integer
         Dim byteCount As Integer
         Dim datablocCount As Integer
-        Dim checksum As Integer
         Dim j As Integer
         Dim k As Integer
         Dim msg As String
         Dim strData() As String
-        Dim recvSize As Integer
-        Dim chunkCount As Integer
-        Dim status As String
         Dim PM_Retry As Integer
         Dim i_result As Integer = 1
 
@@ -304,15 +297,12 @@ CloseConnection:
             'open the input file
             fs = New FileStream(strLangFilePath, FileMode.Open, FileAccess.Read)
 
-            status = "Init"
             bl_result = False
             datablocCount = 0
             k = 0
             j = 0
-            chunkCount = 0
             ReDim strData(2)
 
-            recvSize = 1
             ReDim bytes(300)
 
             lblLoading.Text = "Help Contents"
@@ -504,24 +494,18 @@ CloseConnection:
         Dim fs As FileStream
         Dim myChecksum As Integer = 0
         Dim i As Integer
-        Dim j As Integer
-        Dim page As Integer
         Dim HelpIndexContentStartAddress As Integer
-        Dim k As Integer
         Dim msg As String
         Dim strData() As String
-        Dim recvSize As Integer
         Dim result As Integer
         Dim chunkCount As Integer
         Dim chunkSize As UShort
-        Dim status As String
         Dim returnChecksum As Integer
         Dim strHelpContFilePath As String = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "LangFilePath", "")
 
         'open the input file
         fs = New FileStream(strHelpContFilePath, FileMode.Open, FileAccess.Read)
 
-        status = "Init"
         result = 1
 
         Try
@@ -628,22 +612,16 @@ CloseConnection:
 
         Dim i As Integer
         Dim checksum As Integer
-        Dim myChecksum As Integer
         Dim returnChecksum As Integer
         Dim returncount As Integer
-        Dim chunkCount As Integer
         Dim chunkSize As UShort
-        Dim status As String
         Dim strInputFilePath As String = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "LangFilePath", "")
         Dim msg As String
         Dim result As Integer
         Dim datablocCount As Integer
-        Dim k As Integer
         Dim strData() As String
         Dim recvSize As Integer
         Dim PM_Retry As Integer
-
-        status = "Init"
 
 
         'open the input file
@@ -651,7 +629,6 @@ CloseConnection:
         br = New BinaryReader(fs)
 
         ReDim bytes(300)
-        myChecksum = 0
         result = 1
         recvSize = 0
 
@@ -811,29 +788,22 @@ CloseConnection:
 
         Dim i As Integer
         Dim checksum As Integer
-        Dim myChecksum As Integer
         Dim returnChecksum As Integer
         Dim returncount As Integer
-        Dim chunkCount As Integer
         Dim chunkSize As UShort
-        Dim status As String
         Dim strInputFilePath As String = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "LangFilePath", "")
         Dim msg As String
         Dim result As Integer
         Dim datablocCount As Integer
-        Dim k As Integer
         Dim strData() As String
         Dim recvSize As Integer
         Dim PM_Retry As Integer
-
-        status = "Init"
 
         'open the input file
         fs = New FileStream(strInputFilePath, FileMode.Open, FileAccess.Read)
         br = New BinaryReader(fs)
 
         ReDim bytes(300)
-        myChecksum = 0
         result = 1
         recvSize = 0
 
@@ -973,22 +943,16 @@ CloseConnection:
 
         Dim i As Integer
         Dim checksum As Integer
-        Dim myChecksum As Integer
         Dim returnChecksum As Integer
         Dim returncount As Integer
-        Dim chunkCount As Integer
         Dim chunkSize As UShort
-        Dim status As String
         Dim strInputFilePath As String = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "LangFilePath", "")
         Dim msg As String
         Dim result As Integer
         Dim datablocCount As Integer
-        Dim k As Integer
         Dim strData() As String
         Dim recvSize As Integer
         Dim PM_Retry As Integer
-
-        status = "Init"
 
 
         'open the input file
@@ -1000,7 +964,6 @@ CloseConnection:
         ReDim bytes(300)
         recvSize = 0
         result = 1
-        myChecksum = 0
 
         lblLoading.Text = "Font"
 
