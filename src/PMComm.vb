@@ -1403,11 +1403,9 @@ Module PMComm
     Public Function PM_QueryEEPROMType(ByVal Device As String) As Integer
         Dim intResp As Integer
         Dim bolResp As Boolean = False
-        Dim intFlag As Integer = 16384
 
         Try
-            ' The address 16384 is sent as literal text; intFlag is not used to build the command.
-            bolResp = TxRs232(Device, cmd_PM1000_EEPROMType & "16384")
+            bolResp = TxRs232(Device, cmd_PM1000_EEPROMType & intLargeEepromFittedAddr)
             If bolResp Then
                 ' A reply that does not convert to Integer throws here and ends in the Catch
                 ' below.

@@ -111,7 +111,7 @@ Public Class frmMain
         Me.Refresh()
 
         'Indicate to the PM1000+ that the EEPROM has not been programmed (set to 65535)
-        If PM_Uint16WritetoEEPROM(strDevice, intLargeEepromFittedAddr, 65535) = False Then
+        If PM_Uint16WritetoEEPROM(strDevice, intLargeEepromFittedAddr, EEPROM_Not_Prog_Flag) = False Then
             ' 65535 is written before any section, and 43605 only after all five succeed, so a
             ' load that stops part way leaves the not-programmed value.
             MsgBox("Failed to write EEPROM not programmed flag to PM1000+.", vbCritical + vbOKOnly, "PM1000+ Language Loader Error")
@@ -194,7 +194,7 @@ Public Class frmMain
         Me.Refresh()
 
         'write the EEPROM programmed flag (43605 (as opposed to 65535))
-        If PM_Uint16WritetoEEPROM(strDevice, intLargeEepromFittedAddr, 43605) = False Then
+        If PM_Uint16WritetoEEPROM(strDevice, intLargeEepromFittedAddr, EEPROM_Prog_Flag) = False Then
             ' Reached only when every section returned something other than -1.
             MsgBox("Failed to write EEPROM programmed flag to PM1000+.", vbCritical + vbOKOnly, "PM1000+ Language Loader Error")
             GoTo CloseConnection
@@ -327,9 +327,8 @@ CloseConnection:
                     Return -1
                 End If
 
-                ' 16640 is 16384 + 256, the address the first page actually lands on;
-                ' SendHelpIndex also counts from 16640, so these values must change together.
-                bl_result = PM_FloatWritetoEEPROM(strDevice, intHelpStartPtrAddr, 16640)
+                ' The first page lands on HelpBaseAddress, which SendHelpIndex also counts from.
+                bl_result = PM_FloatWritetoEEPROM(strDevice, intHelpStartPtrAddr, HelpBaseAddress)
                 If bl_result = False Then
                     MsgBox("Failed to write Help start pointer to PM1k+ EEPROM.", vbCritical, "PM1000+ Language Loader Error")
                     Return -1
@@ -340,8 +339,8 @@ CloseConnection:
                 ' page; 0 bytes give one empty final block.
                 byteCount = Uint_HelpByteCount
                 ' The address is advanced before each send, so starting here puts the first page
-                ' at 16640.
-                intCurrentEEPROMAddress = 16384
+                ' at HelpBaseAddress.
+                intCurrentEEPROMAddress = HelpBaseAddress - 256
 
                 'transfer data from input stream to EEPROM in 256 byte chunks
                 ' A rejected page is sent again even when it leaves 256 bytes or fewer.
@@ -517,7 +516,7 @@ CloseConnection:
             ' first to set Uint_HelpByteCount. "/" is floating division and the Integer assignment
             ' rounds to nearest, so a help length of 1000 gives 1000/256 + 1 = 4.9 → 5, and the
             ' index goes to 16640 + 5 × 256 = 17920.
-            HelpIndexContentStartAddress = 16640 + chunkCount * 256
+            HelpIndexContentStartAddress = HelpBaseAddress + chunkCount * 256
             ' Menu titles begin one page after the index, so the index block must be at most 256
             ' bytes (128 two-byte entries) to stay out of the titles page.
             intMenuTitleStartAddress = HelpIndexContentStartAddress + 256

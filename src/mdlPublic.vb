@@ -79,7 +79,7 @@ Module mdlPublic
     ''' <summary>
     ''' Programming starts at HelpBaseAddress, just past the header table that ends at &amp;H408B.
     ''' </summary>
-    Public intCurrentEEPROMAddress As Integer = &H4100   'Keeps track of current programming address as programming takes place. This is the address within the EEPROM which we will next attempt to store a byte to.
+    Public intCurrentEEPROMAddress As Integer = HelpBaseAddress   'Keeps track of current programming address as programming takes place. This is the address within the EEPROM which we will next attempt to store a byte to.
     Public intPageCount As Integer = 0  'Keeps track of EEPROM pages written to.
     Public boolASCII As Boolean = True   'Setting for ascii or utf-8 conversion.
 
