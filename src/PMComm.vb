@@ -1316,7 +1316,7 @@ Module PMComm
                 ' For intCount of 256 or more, byteData is sent as it stands with no padding.
                 ' TxRs232Data splits it into full 8 byte chunks only when its length is exactly
                 ' 256.
-                strResp = comm.ReadLine.ToString
+                strResp = comm.ReadLine
             End If
         Else
             ' The block write exists only for PM1000+. Other devices get a message box and the
@@ -1409,7 +1409,7 @@ Module PMComm
             If bolResp Then
                 ' A reply that does not convert to Integer throws here and ends in the Catch
                 ' below.
-                intResp = comm.ReadLine.ToString
+                intResp = comm.ReadLine
                 ' A reply of -1 returns 1 and a reply of -21931 returns 2. Any other number
                 ' returns -1, and a failed send returns 0.
                 If intResp = -1 Then

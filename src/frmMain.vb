@@ -1092,18 +1092,15 @@ CloseConnection:
     ''' Empty if no port was ever selected.
     ''' </summary>
     Private Function getPortNumber() As String
-        Dim stringport As String = Nothing
-        stringport = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "SelPort", "")
-        Return stringport
+        Return GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "SelPort", "")
     End Function
 
     Private Function getBaudRate() As Integer
-        Dim intBaudRate As String = Nothing
-        intBaudRate = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "BaudRate", "")
+        Dim strBaudRate As String = GetSetting("Mellato PM1000 EEPROM Load Software", "User Settings", "BaudRate", "")
 
-        If intBaudRate = "9600" Then Return 9600
-        If intBaudRate = "19200" Then Return 19200
-        If intBaudRate = "38400" Then Return 38400
+        If strBaudRate = "9600" Then Return 9600
+        If strBaudRate = "19200" Then Return 19200
+        If strBaudRate = "38400" Then Return 38400
 
         ' Any saved value other than the three offered rates, including none, falls back to 19200,
         ' the rate preselected in the designer.

@@ -130,8 +130,6 @@ Module mdlPublic
     'Updates a progress bar to a specified value proportional to the percentage passed through the function.
     'Returns the same percentage but as a value usable by a progress bar (i.e from 0-Length of progress bar).
     Public Function ProgressBarValue(ByVal dblA As Double) As Double
-        Dim dblThisValue As Double
-
         If dblA > 100 Then
             dblA = 100
         End If
@@ -141,8 +139,7 @@ Module mdlPublic
             dblA = 0
         End If
 
-        dblThisValue = dblA
-        Return dblThisValue
+        Return dblA
     End Function
 
     Public Function ReadFileContentsToUShortArray(ByVal FilePath As String) As System.Array
