@@ -853,7 +853,7 @@ Module PMComm
     '# Must equal either 0.1, 0.4, 1.6 and 6, 0 (for autorange).
     '############################################################################################################################
     Public Function PM_Set_A_Range(ByVal Device As String, ByVal Range As Double, ByVal Group As Integer) As Integer
-        Dim v_range As Integer
+        Dim a_range As Integer
         Dim Response As String
         Dim autoRange As Boolean = False
         'PM1000+
@@ -862,24 +862,24 @@ Module PMComm
             If (Device = "PM1000+") Then
                 'Look up and configure correct current channel
                 If (Range = 100.0) Then
-                    v_range = 6
+                    a_range = 6
                 ElseIf (Range = 25.0) Then
-                    v_range = 5
+                    a_range = 5
                 ElseIf (Range = 6.25) Then
-                    v_range = 4
+                    a_range = 4
                 ElseIf (Range = 1.6) Then
-                    v_range = 3
+                    a_range = 3
                 ElseIf (Range = 0.4) Then
-                    v_range = 2
+                    a_range = 2
                 ElseIf (Range = 0.1) Then
-                    v_range = 1
+                    a_range = 1
                 ElseIf (Range) = 0 Then
-                    v_range = 0
+                    a_range = 0
                 Else
                     Return 0
                 End If
                 'Check if instrument is in Auto Range for Current, if so then don't try to set a range
-                If (v_range = 0) Then
+                If (a_range = 0) Then
                     TxRs232(Device, cmd_PM1000_ARangeAuto)
                     TxRs232(Device, cmd_PM1000_AutoARangeQuery)
                     Response = comm.ReadLine
@@ -887,11 +887,11 @@ Module PMComm
                         autoRange = True
                     End If
                 Else
-                    TxRs232(Device, cmd_PM1000_ARangeFix & v_range)
+                    TxRs232(Device, cmd_PM1000_ARangeFix & a_range)
                     TxRs232(Device, cmd_PM1000_ARangeQuery)
                 End If
                 Response = comm.ReadLine
-                If (Response = v_range Or autoRange) Then
+                If (Response = a_range Or autoRange) Then
                     Return 1
                 Else
                     Return 0
@@ -903,30 +903,30 @@ Module PMComm
             Sleep(200)
             'Look up and configure correct current channel
             If (Range = 250.0) Then
-                v_range = 9
+                a_range = 9
             ElseIf (Range = 100.0) Then
-                v_range = 8
+                a_range = 8
             ElseIf (Range = 50) Then
-                v_range = 7
+                a_range = 7
             ElseIf (Range = 25.0) Then
-                v_range = 6
+                a_range = 6
             ElseIf (Range = 10.0) Then
-                v_range = 5
+                a_range = 5
             ElseIf (Range = 5.0) Then
-                v_range = 4
+                a_range = 4
             ElseIf (Range = 2.5) Then
-                v_range = 3
+                a_range = 3
             ElseIf (Range = 1.0) Then
-                v_range = 2
+                a_range = 2
             ElseIf (Range = 0.5) Then
-                v_range = 1
+                a_range = 1
             ElseIf (Range) = 0 Then
-                v_range = -1
+                a_range = -1
             Else
                 Return 0
             End If
             'Check if instrument is in Auto Range for Current, if so then don't try to set a range
-            If (v_range = -1) Then
+            If (a_range = -1) Then
                 TxRs232(Device, cmd_PM6000_ARangeAuto)
                 Sleep(200)
                 'Query the range selected
@@ -939,14 +939,14 @@ Module PMComm
                     Return 0
                 End If
             Else
-                TxRs232(Device, cmd_PM6000_ARangeFix & v_range)
+                TxRs232(Device, cmd_PM6000_ARangeFix & a_range)
                 Sleep(200)
                 'Query the range selected
                 TxRs232(Device, cmd_PM6000_ARangeQuery)
                 Sleep(200)
             End If
             Response = comm.ReadLine
-            If (Response = v_range) Then
+            If (Response = a_range) Then
                 Return 1
             Else
                 Return 0
